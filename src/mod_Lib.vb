@@ -299,9 +299,10 @@ End Function
 
 ''' <summary>
 ''' Creates each missing folder along sDir, one level at a time, after dropping a trailing
-''' backslash. Only a path starting "\\" or a drive form "X:\" is accepted; any other form returns
-''' False without touching the disk. Any runtime error, such as MkDir being refused, also returns
-''' False.
+''' backslash. Only a path starting "\\", a drive form "X:\" or a path rooted at "/" is accepted,
+''' the last keeping its part before the first backslash as the fixed start, as a drive does; any
+''' other form returns False without touching the disk. Any runtime error, such as MkDir being
+''' refused, also returns False.
 ''' </summary>
 Public Function CreateDir(ByRef sDir As String) As Boolean
 
@@ -326,6 +327,9 @@ Public Function CreateDir(ByRef sDir As String) As Boolean
         If Mid(sTemp, 2, 2) = ":\" Then
             CreateDir = True
             lParseChar = InStr(4, sTemp, "\")
+        ElseIf Mid(sTemp, 1, 1) = "/" Then
+            CreateDir = True
+            lParseChar = InStr(sTemp, "\")
         End If
     End If
     If CreateDir Then
