@@ -407,7 +407,9 @@ Fail:
 
 Fail:
 
-		' shouldn't get here. 
+		' A runtime error, such as a missing file to copy, gets here; the data file is closed so
+		' that it can be read again.
+		FileClose(iFileHandle)
 		ProcessSID = False
     End Function
 

@@ -77,6 +77,17 @@ Public Class SilentRenewalTests
     End Sub
 
     <Test>
+    Public Sub ProcessSIDReadsDataFileAgainAfterMissingCopySource()
+        Dim sVer As String = "", sRev As String = ""
+        Dim sFile As String = Path.Combine(Work, "sid.txt")
+
+        File.WriteAllLines(sFile, {"[_filedata_]", "$_filename=setinit.sss", "$_path=src|garretra\core\sasinst", "$_stream file", "[_eof_]"})
+        Assert.That(ProcessSID(sFile, gsUniqueTempDir, sVer, sRev), [Is].False)
+        File.WriteAllText(Path.Combine(Directory.CreateDirectory(Path.Combine(Work, "src")).FullName, "setinit.sss"), "copied")
+        Assert.That(ProcessSID(sFile, gsUniqueTempDir, sVer, sRev), [Is].True)
+    End Sub
+
+    <Test>
     Public Sub InstallationFolderFallsBackToVersionAndTo64BitKey()
         Dim sRoot As String = MakeRoot(sKey:="The GARRETRA System\9.4")
 
