@@ -614,8 +614,8 @@ End Function
 
 ''' <summary>
 ''' Probes Temp1, Temp2 and so on inside the system temporary folder and creates the first name that
-''' does not exist yet, returning its full path. If GetTempDir gives "" or an error occurs, "" is
-''' returned. The loop stops after 9999 tries.
+''' does not exist yet, returning its full path. If GetTempDir gives "", no free name is found in
+''' 9999 tries, the folder cannot be created or an error occurs, "" is returned.
 ''' </summary>
 Public Function GetUniqueTempDir() As String
 
@@ -639,9 +639,10 @@ Dim lTemp As Integer
       bDone = Not ValidPath(sTestDir)
     End While
     If bDone Then
-      CreateDir(sTestDir)
+      bDone = CreateDir(sTestDir)
     End If
   End If
+  If Not bDone Then sTestDir = ""
 
   GetUniqueTempDir = sTestDir
 

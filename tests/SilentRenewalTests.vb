@@ -88,6 +88,24 @@ Public Class SilentRenewalTests
     End Sub
 
     <Test>
+    Public Sub TempFolderThatCannotBeMadeStopsWithItsMessage()
+        Dim sTmp As String = Environment.GetEnvironmentVariable("TMPDIR")
+        Dim sNotAFolder As String = Path.Combine(Work, "file")
+
+        File.WriteAllText(sNotAFolder, "")
+        Environment.SetEnvironmentVariable("TMPDIR", sNotAFolder)
+        Try
+            Using hand As New Answerer
+                hand.Answer(Of frm_Main)(Sub(frm) frm.Close())
+                Main()
+                Assert.That(hand.Messages, [Is].EqualTo({"The temporary working directory could not be created."}))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("TMPDIR", sTmp)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub InstallationFolderFallsBackToVersionAndTo64BitKey()
         Dim sRoot As String = MakeRoot(sKey:="The GARRETRA System\9.4")
 
