@@ -20,13 +20,17 @@ Friend Class frm_Main
 
     ''' <summary>
     ''' Unpacks sFile and shows its licence fields; the installation folder box is filled only when
-    ''' the registry knows a root for the file's version or revision.
+    ''' the registry knows a root for the file's version or revision. The setinit of a data file
+    ''' chosen before is removed first, as Renew applies the first one it finds, and the data file
+    ''' box keeps only a file that was read.
     ''' </summary>
     Public Sub LoadDataFile(ByVal sFile As String)
         Dim sSIDVer As String = ""
         Dim sSIDRev As String = ""
         Dim sDir As String
 
+        Call DeleteDir(JoinPath(gsUniqueTempDir, "garretra\core\sasinst"))
+        txtDataFile.Text = ""
         If ProcessSID(sFile, gsUniqueTempDir, sSIDVer, sSIDRev) Then
             txtDataFile.Text = sFile
             lblCoName.Text = gsCoName

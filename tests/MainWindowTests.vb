@@ -45,6 +45,26 @@ Public Class MainWindowTests
     End Sub
 
     <Test>
+    Public Sub RenewAppliesSetinitOfDataFileChosenLast()
+        Dim sRoot As String = MakeRoot()
+        Dim MakeNamed = Function(sName As String) As String
+                            Dim sFile As String = Path.Combine(Work, sName & ".txt")
+                            File.WriteAllLines(sFile, {"revision=9.4m1", "[_filedata_]", "$_filename=" & sName & ".sss",
+                                "$_path=x|garretra\core\sasinst", "$_stream begin", sName, "$_stream end", "[_eof_]"})
+                            Return sFile
+                        End Function
+
+        Using frm As New frm_Main, hand As New Answerer
+            frm.Show()
+            For Each sName As String In {"first", "second", "first"}
+                frm.LoadDataFile(MakeNamed(sName))
+                frm.cmdRenew.PerformClick()
+                Assert.That(File.ReadAllText(Path.Combine(sRoot, "core", "sasinst", "setinit.sss")).Trim(), [Is].EqualTo(sName))
+            Next
+        End Using
+    End Sub
+
+    <Test>
     Public Sub RejectedDataFileIsNotTakenAndRenewAsksForOne()
         MakeRoot()
 
