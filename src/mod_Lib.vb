@@ -267,20 +267,20 @@ Dim lTemp As Integer
   ParseString(sVer1, ".", sVerArray1)
   ParseString(sVer2, ".", sVerArray2)
 
-  CompareVersions = 0
+  CompareVersions = VER_EQUALS
   lTemp = 1
 
   ' Parts of sVer1 beyond the end of sVer2 matter only if nonzero, so "1.2.0" equals "1.2".
-  While lTemp <= UBound(sVerArray1) And CompareVersions = 0
+  While lTemp <= UBound(sVerArray1) And CompareVersions = VER_EQUALS
     If lTemp > UBound(sVerArray2) Then
       If Val(sVerArray1(lTemp)) > 0 Then
-        CompareVersions = 2
+        CompareVersions = VER_GREATER_THAN
       End If
     Else
       If Val(sVerArray1(lTemp)) < Val(sVerArray2(lTemp)) Then
-        CompareVersions = 1
+        CompareVersions = VER_LESS_THAN
       ElseIf Val(sVerArray1(lTemp)) > Val(sVerArray2(lTemp)) Then
-        CompareVersions = 2
+        CompareVersions = VER_GREATER_THAN
       End If
     End If
     lTemp = lTemp + 1
@@ -288,9 +288,9 @@ Dim lTemp As Integer
 
   ' Continues with the parts only sVer2 has, starting just past sVer1's last index.
   lTemp = UBound(sVerArray1) + 1
-  While lTemp <= UBound(sVerArray2) And CompareVersions = 0
+  While lTemp <= UBound(sVerArray2) And CompareVersions = VER_EQUALS
     If Val(sVerArray2(lTemp)) > 0 Then
-      CompareVersions = 1
+      CompareVersions = VER_LESS_THAN
     End If
     lTemp = lTemp + 1
   End While
@@ -857,7 +857,7 @@ Dim result As Integer
 Dim tBI As BrowseInfo
 
   tBI.lOwner = lFormHwnd
-  tBI.sDisplayName = New String(Chr(0), 260)
+  tBI.sDisplayName = New String(Chr(0), MAX_PATH)
   tBI.sTitle = sTitle
   tBI.lFlags = BIF_VALIDATE Or _
                BIF_USENEWUI Or _

@@ -492,7 +492,7 @@ Fail:
         ' False.
         sLogFile = JoinPath(sGARRETRAConfigDir, "setinit.log")
         ' This path goes unquoted on the command line, unlike the quoted log and sasuser paths.
-        sShortConfig = GetShortName(JoinPath(sGARRETRAConfigDir, "SASV9.CFG"))
+        sShortConfig = GetShortName(JoinPath(sGARRETRAConfigDir, GARRETRA_CONFIG_FILE))
 
         bReadOnlyError = False
 
@@ -559,12 +559,12 @@ Fail:
 
         sTempFile = GetShortName(sTempFile)
 
-        sCommand = GetShortName(JoinPath(sCoreRoot, "GARRETRA.EXE"))
+        sCommand = GetShortName(JoinPath(sCoreRoot, APP_EXE))
         sCommandLine = "-sysin " & sTempFile & " -setinit -log " & Chr(34) & sLogFile & Chr(34)
         sCommandLine = sCommandLine & " -icon -nologo -config " & sShortConfig & " -noautoexec " & "-msg !SASROOT\core\sasmsg"
         sCommandLine = sCommandLine & " -sasuser " & Chr(34) & sGARRETRAConfigDir & "\..\..\InstallMisc" & Chr(34)
 
-        If (Len(sCommand) + Len(sCommandLine) + 2) > 260 Then
+        If (Len(sCommand) + Len(sCommandLine) + 2) > MAX_PATH Then
             sConfigFile = JoinPath(gsUniqueTempDir, "xconfig.cfg")
             If ValidFile(sConfigFile) Then
                 ' Deletes a stale config file from an earlier run before writing a new one.
@@ -664,7 +664,7 @@ Fail:
 
             Do While Not EOF(iHandle)
                 sLine = LineInput(iHandle)
-                If InStr(sLine, "NOTE: Siteinfo data have been updated.") > 0 Then
+                If InStr(sLine, LOG_CHECK_STRING) > 0 Then
                     bRet = True
                     Exit Do
                 End If
@@ -990,7 +990,7 @@ Fail:
 		If Len(sSIDRev) > 0 Then
 			' try to grab the most restrictive first (rev specific.)
 
-			iKey = &H80000002
+			iKey = HKEY_LOCAL_MACHINE
 			sPath = "SOFTWARE\GARRETRA Institute Inc.\The GARRETRA System\" & sSIDRev
 			sValName = "DefaultRoot"
 
@@ -999,7 +999,7 @@ Fail:
 			If Len(sRet) = 0 Then
 				' just try the default.  There's no way to know 
 				' without trying.
-				iKey = &H80000002
+				iKey = HKEY_LOCAL_MACHINE
 				' From here on the key path is held in sValName and the value name in sPath, but
 				' they are passed in the same argument order as the first lookup.
 				sValName = "SOFTWARE\GARRETRA Institute Inc.\GARRETRA 64 System\" & sSIDRev
@@ -1012,7 +1012,7 @@ Fail:
 		If Len(sSIDVer) > 0 And Len(sRet) = 0 Then
 			' try to grab the most restrictive first (ver specific.)
 
-			iKey = &H80000002
+			iKey = HKEY_LOCAL_MACHINE
 			sValName = "SOFTWARE\GARRETRA Institute Inc.\The GARRETRA System\" & sSIDVer
 			sPath = "DefaultRoot"
 
@@ -1021,7 +1021,7 @@ Fail:
 			If Len(sRet) = 0 Then
 				' just try the default.  There's no way to know 
 				' without trying.
-				iKey = &H80000002
+				iKey = HKEY_LOCAL_MACHINE
 				sValName = "SOFTWARE\GARRETRA Institute Inc.\GARRETRA 64 System\" & sSIDVer
 				sPath = "DefaultRoot"
 
@@ -1039,7 +1039,7 @@ Fail:
 	Public Sub CopySIDFile(ByRef sSIDFile As String, ByRef sCoreRoot As String)
 		Dim sSidTarget As String
 
-		sSidTarget = JoinPath(sCoreRoot, "core\sasinst\sid.txt")
+		sSidTarget = JoinPath(sCoreRoot, "core\sasinst\" & SID_FILE_NAME)
 		If ValidFile(sSidTarget) Then
 			On Error Resume Next
 			Kill(sSidTarget)
