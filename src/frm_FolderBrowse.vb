@@ -83,8 +83,8 @@ Friend Class frm_FolderBrowse
 		' Each control gets the character set, then the default font name when the set is 0, then
 		' the size.
 		For Each ctlControl In Me.Controls
-			ctlControl.Font = FontChangeGdiCharSet(ctlControl.Font, CByte(gsCharset))
-			If CDbl(gsCharset) = 0 Then ctlControl.Font = FontChangeName(ctlControl.Font, gsDefaultFont)
+			ctlControl.Font = FontChangeGdiCharSet(ctlControl.Font, gsCharset)
+			If gsCharset = 0 Then ctlControl.Font = FontChangeName(ctlControl.Font, gsDefaultFont)
 			ctlControl.Font = FontChangeSize(ctlControl.Font, glFontSize)
 		Next ctlControl
 		On Error GoTo 0

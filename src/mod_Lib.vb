@@ -414,7 +414,6 @@ Public Function FastReadINIValue(ByRef sSection As String, ByRef sKeyName As Str
 ' If the INI file is not open, OpenINIFile will be called.
 
 Dim sIndex As String
-Dim lTemp As Integer
 
     FastReadINIValue = sDefaultVal
     If OpenINIFile(sINIFile) Then
@@ -887,7 +886,6 @@ Dim sKeyName As String
 Dim sLine As String
 Dim sData As String
 Dim sIndex As String
-Dim lTemp As Integer
 Dim lFileNum As Integer
 Dim lParse As Integer
 
@@ -1042,10 +1040,7 @@ Public Function SetINIFileValue(ByRef sSection As String, ByRef sKeyName As Stri
 
 ' Sets the value of sKeyName in sSection of sINIFile with sValue.
 
-Dim lTemp As Boolean
-
-  lTemp = WritePrivateProfileStringA(sSection, sKeyName, sValue, sINIFile)
-  SetINIFileValue = lTemp
+  SetINIFileValue = WritePrivateProfileStringA(sSection, sKeyName, sValue, sINIFile)
 End Function
 
 ''' <summary>

@@ -434,11 +434,7 @@ Fail:
 	''' and Mid starts at 1, so the whole text comes back.
 	''' </summary>
 	Private Function GetSIDValue(ByRef sLine As String) As String
-		Dim sRet As String
-
-
-		sRet = Mid(sLine, InStr(sLine, "=") + 1, Len(sLine))
-		GetSIDValue = sRet
+		GetSIDValue = Mid(sLine, InStr(sLine, "=") + 1, Len(sLine))
 	End Function
 
 	''' <summary>
@@ -968,10 +964,7 @@ Fail:
 
 
 	Public Function BuildCurrentVersion() As String
-		Dim sVersion As String
-
-        sVersion = CStr(My.Application.Info.Version.Major) & ".0." & CStr(My.Application.Info.Version.Minor) & "." & CStr(My.Application.Info.Version.Revision)
-        BuildCurrentVersion = sVersion
+        BuildCurrentVersion = My.Application.Info.Version.Major & ".0." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Revision
     End Function
 
 	''' <summary>
