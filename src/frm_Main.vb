@@ -60,7 +60,7 @@ Friend Class frm_Main
 
     Private Sub cmdRenew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRenew.Click
         Dim dtExpire As Date
-        Dim sLangPath As String
+        Dim sSetinitDir As String
         Dim sSetinitFile As String
         Dim sLogFile As String = ""
 
@@ -81,8 +81,8 @@ Friend Class frm_Main
             Exit Sub
         End If
 
-        sLangPath = JoinPath(gsUniqueTempDir, "garretra\core\sasinst")
-        sSetinitFile = JoinPath(sLangPath, Dir(JoinPath(sLangPath, "*.sss")))
+        sSetinitDir = JoinPath(gsUniqueTempDir, "garretra\core\sasinst")
+        sSetinitFile = JoinPath(sSetinitDir, Dir(JoinPath(sSetinitDir, "*.sss")))
 
         If ApplySetinit(txtDataFile.Text, sSetinitFile, txtFolder.Text, txtFolder.Text, sLogFile) Then
             MsgBox(FastReadINIValue("Strings", "MSG_RENEW_SUCCESS", "The GARRETRA software has been renewed.", gsLangFile), MsgBoxStyle.Information, Me.Text)

@@ -87,7 +87,7 @@ Module mod_Main
 	''' no message.
 	''' </summary>
 	Sub Main()
-		Dim sTmpDir As String
+		Dim sCmdLine As String
 
 		On Error GoTo Fail
 
@@ -95,10 +95,10 @@ Module mod_Main
 
 		' Lowercasing makes every switch test below case-insensitive, and the data-file path that
 		' RunSilent extracts is lowercased as well.
-		sTmpDir = LCase(Command())
+		sCmdLine = LCase(Command())
 
-		If InStr(sTmpDir, "-allowexpiredlicense") > 0 _
-		  Or InStr(sTmpDir, "/allowexpiredlicense") Then
+		If InStr(sCmdLine, "-allowexpiredlicense") > 0 _
+		  Or InStr(sCmdLine, "/allowexpiredlicense") Then
 			gbAllowBadSetinit = True
 		End If
 
@@ -111,8 +111,8 @@ Module mod_Main
 
 		If Len(gsUniqueTempDir) > 0 Then
 			' if we're allowed to run in silent mode ... go do it. 
-			If InStr(sTmpDir, "/s") > 0 Or InStr(sTmpDir, "-s") > 0 Then
-				Call RunSilent(sTmpDir)
+			If InStr(sCmdLine, "/s") > 0 Or InStr(sCmdLine, "-s") > 0 Then
+				Call RunSilent(sCmdLine)
 				' The temporary folder is removed here only after a silent run; the windowed
 				' branch does not call CleanUpTempDir here.
 				Call CleanUpTempDir()
@@ -153,8 +153,8 @@ Fail:
 		Dim bSIDOK As Boolean
 		Dim bEOFFound As Boolean
 		Dim bStreamFound As Boolean
-		Dim bStreamDone As Boolean
-		Dim bFirstFile As Boolean
+		Dim bStreamOpen As Boolean
+		Dim bEntryWritten As Boolean
 		Dim bCopyStream As Boolean
 		Dim iStreamCount As Integer
 		Dim iFileHandle As Integer
@@ -192,7 +192,7 @@ Fail:
 		bSIDOK = True
 		bEOFFound = False
 		bStreamFound = False
-		bFirstFile = True
+		bEntryWritten = True
 
 		' A missing file skips all parsing, and the method still returns True because bSIDOK
 		' starts True.
@@ -218,7 +218,7 @@ Fail:
 					End If
 					bStreamFound = True
 				ElseIf InStr(sLCaseLine, "[_eof_]") = 1 Then
-					If bStreamDone Then
+					If bStreamOpen Then
 						bSIDOK = False
 					End If
 					' Leaving the section stops the per-entry parsing below until another
@@ -229,12 +229,12 @@ Fail:
 
 				If bSIDOK And bStreamFound Then
 					' A new filename is accepted only when no stream is open and the previous
-					' entry has been written, because bFirstFile is True again only after a write.
+					' entry has been written, because bEntryWritten is True again only after a write.
 					' It also resets all per-entry state.
 					If InStr(sLCaseLine, "$_filename") = 1 Then
-						If bStreamDone Then
+						If bStreamOpen Then
 							bSIDOK = False
-						ElseIf Not bFirstFile Then
+						ElseIf Not bEntryWritten Then
 							bSIDOK = False
 						Else
 							sFileName = GetSIDValue(sLine)
@@ -242,9 +242,9 @@ Fail:
 							sSIDDate = ""
 							sSIDTime = ""
 							sSIDStream = ""
-							bStreamDone = False
+							bStreamOpen = False
 							bCopyStream = False
-							bFirstFile = False
+							bEntryWritten = False
 						End If
 					ElseIf InStr(sLCaseLine, "$_path") = 1 Then
 						sSIDPath = GetSIDValue(sLine)
@@ -259,21 +259,21 @@ Fail:
                         ' condition below.
                         sSIDStream = sLine
 						If InStr(sLCaseLine, "begin") > 0 Then
-							If bStreamDone Then
+							If bStreamOpen Then
 								bSIDOK = False
 							Else
-								bStreamDone = True
+								bStreamOpen = True
 								iStreamCount = 0
 								' Content lines go from index 1 upward; element 0 is left unset.
 								ReDim aStream(0)
-								' bStreamDone stays True while inside an inline stream and flips
+								' bStreamOpen stays True while inside an inline stream and flips
 								' to False at the end marker, which also ends this inner loop.
-								Do While bSIDOK And bStreamDone And Not EOF(iFileHandle)
+								Do While bSIDOK And bStreamOpen And Not EOF(iFileHandle)
 									sLine = LineInput(iFileHandle)
 									sLCaseLine = LCase(sLine)
 									' The end marker itself is not stored as content.
 									If InStr(sLCaseLine, "$_stream") = 1 And InStr(sLCaseLine, "end") > 0 Then
-										bStreamDone = False
+										bStreamOpen = False
 									Else
 										iStreamCount = iStreamCount + 1
 										ReDim Preserve aStream(iStreamCount)
@@ -351,11 +351,11 @@ Fail:
 							' beside the data file instead of taken from inline lines. Anything
 							' else is malformed.
 							If InStr(sLCaseLine, "file") > 1 Then
-								If bStreamDone Then
+								If bStreamOpen Then
 									bSIDOK = False
 								Else
 									bCopyStream = True
-									bStreamDone = False
+									bStreamOpen = False
 								End If
 							Else
 								bSIDOK = False
@@ -364,9 +364,9 @@ Fail:
                     End If
 
 					' An entry is written once its filename, path and stream are known and no
-					' inline stream is still open. bFirstFile being False means the filename has
+					' inline stream is still open. bEntryWritten being False means the filename has
 					' been seen but not yet written.
-					If bSIDOK And Not bFirstFile And Not bStreamDone _
+					If bSIDOK And Not bEntryWritten And Not bStreamOpen _
 					  And Len(sFileName) > 0 And Len(sSIDPath) > 0 _
 					  And Len(sSIDStream) > 0 Then
 						' In copy mode, the source subfolder is resolved against the folder that
@@ -393,7 +393,7 @@ Fail:
 						End If
 						' Marks the entry as written, which stops the write condition from firing
 						' again and lets the next $_filename through.
-						bFirstFile = True
+						bEntryWritten = True
 					End If
                 End If
 
@@ -731,113 +731,113 @@ Fail:
     ''' </summary>
     Public Function GetLangName(ByRef sLangCode As String) As String
         Dim sRet As String
-        Dim lpBuffer As String
+        Dim sDefaultName As String
         Dim sKey As String
 
         sKey = "LANG_NAME_" & UCase(sLangCode)
         Select Case sLangCode
             Case "ar"
-                lpBuffer = "Arabic"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Arabic"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "zh"
-                lpBuffer = "Chinese (Simplified)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Chinese (Simplified)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "zt"
-                lpBuffer = "Chinese (Traditional)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Chinese (Traditional)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "cs"
-                lpBuffer = "Czech"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Czech"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "da"
-                lpBuffer = "Danish"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Danish"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "07"
-                lpBuffer = "DBCS pieces of translation"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "DBCS pieces of translation"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "nl"
-                lpBuffer = "Dutch"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Dutch"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "en"
-                lpBuffer = "English"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "English"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "ep"
-                lpBuffer = "English (Uppercase)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "English (Uppercase)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "fi"
-                lpBuffer = "Finnish"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Finnish"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "fr"
-                lpBuffer = "French"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "French"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "fc"
-                lpBuffer = "French/Canadian"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "French/Canadian"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "fs"
-                lpBuffer = "French (Swiss)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "French (Swiss)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "de"
-                lpBuffer = "German"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "German"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "ds"
-                lpBuffer = "German (Swiss)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "German (Swiss)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "el"
-                lpBuffer = "Greek"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Greek"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "iw"
-                lpBuffer = "Hebrew"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Hebrew"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "hu"
-                lpBuffer = "Hungarian"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Hungarian"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "it"
-                lpBuffer = "Italian"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Italian"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "ja"
-                lpBuffer = "Japanese"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Japanese"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "09"
-                lpBuffer = "Primary or secondary Japanese encoding"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Primary or secondary Japanese encoding"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "08"
-                lpBuffer = "Primary or secondary Japanese encoding"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Primary or secondary Japanese encoding"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "ko"
-                lpBuffer = "Korean"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Korean"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "no"
-                lpBuffer = "Norwegian"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Norwegian"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "pl"
-                lpBuffer = "Polish"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Polish"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "pt"
-                lpBuffer = "Portuguese"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Portuguese"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "ru"
-                lpBuffer = "Russian"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Russian"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "sk"
-                lpBuffer = "Slovak(ian)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Slovak(ian)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "sl"
-                lpBuffer = "Slovenian"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Slovenian"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "es"
-                lpBuffer = "Spanish (Castillian)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Spanish (Castillian)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "em"
-                lpBuffer = "Spanish (Latin American)"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Spanish (Latin American)"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "sv"
-                lpBuffer = "Swedish"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Swedish"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "th"
-                lpBuffer = "Thai"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Thai"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
             Case "tr"
-                lpBuffer = "Turkish"
-                sRet = FastReadINIValue("Strings", sKey, lpBuffer, gsLangFile)
+                sDefaultName = "Turkish"
+                sRet = FastReadINIValue("Strings", sKey, sDefaultName, gsLangFile)
 
             Case Else
                 sRet = ""
@@ -859,7 +859,7 @@ Fail:
         Dim sDataDir As String
         Dim sCoreRoot As String
         Dim sFile As String
-        Dim sLangPath As String
+        Dim sSetinitDir As String
         Dim sLogFile As String
         Dim sSetinitFile As String
         Dim sSIDFile As String
@@ -887,11 +887,11 @@ Fail:
             ' process the SID now.
             bRet = ProcessSID(sSIDFile, gsUniqueTempDir, sSIDVer, sSIDRev)
             If bRet Then
-                sLangPath = JoinPath(gsUniqueTempDir, "garretra\core\sasinst")
+                sSetinitDir = JoinPath(gsUniqueTempDir, "garretra\core\sasinst")
                 ' The setinit path is fixed from the first .sss match; the loop below only runs
                 ' Dir to exhaustion and never changes it.
-                sFile = Dir(JoinPath(sLangPath, "*.sss"))
-                sSetinitFile = JoinPath(sLangPath, sFile)
+                sFile = Dir(JoinPath(sSetinitDir, "*.sss"))
+                sSetinitFile = JoinPath(sSetinitDir, sFile)
                 Do While Len(sFile) > 0
                     sFile = Dir()
                 Loop
@@ -993,12 +993,10 @@ Fail:
 				' just try the default.  There's no way to know 
 				' without trying.
 				iKey = HKEY_LOCAL_MACHINE
-				' From here on the key path is held in sValName and the value name in sPath, but
-				' they are passed in the same argument order as the first lookup.
-				sValName = "SOFTWARE\GARRETRA Institute Inc.\GARRETRA 64 System\" & sSIDRev
-				sPath = "DefaultRoot"
+				sPath = "SOFTWARE\GARRETRA Institute Inc.\GARRETRA 64 System\" & sSIDRev
+				sValName = "DefaultRoot"
 
-				sRet = GetRegistryValue(iKey, sValName, sPath)
+				sRet = GetRegistryValue(iKey, sPath, sValName)
 			End If
 		End If
 
@@ -1006,19 +1004,19 @@ Fail:
 			' try to grab the most restrictive first (ver specific.)
 
 			iKey = HKEY_LOCAL_MACHINE
-			sValName = "SOFTWARE\GARRETRA Institute Inc.\The GARRETRA System\" & sSIDVer
-			sPath = "DefaultRoot"
+			sPath = "SOFTWARE\GARRETRA Institute Inc.\The GARRETRA System\" & sSIDVer
+			sValName = "DefaultRoot"
 
-			sRet = GetRegistryValue(iKey, sValName, sPath)
+			sRet = GetRegistryValue(iKey, sPath, sValName)
 
 			If Len(sRet) = 0 Then
 				' just try the default.  There's no way to know 
 				' without trying.
 				iKey = HKEY_LOCAL_MACHINE
-				sValName = "SOFTWARE\GARRETRA Institute Inc.\GARRETRA 64 System\" & sSIDVer
-				sPath = "DefaultRoot"
+				sPath = "SOFTWARE\GARRETRA Institute Inc.\GARRETRA 64 System\" & sSIDVer
+				sValName = "DefaultRoot"
 
-				sRet = GetRegistryValue(iKey, sValName, sPath)
+				sRet = GetRegistryValue(iKey, sPath, sValName)
 			End If
 		End If
 
