@@ -495,7 +495,7 @@ Public Function GetRegistryValue(ByRef lRoot As Integer, ByRef sKey As String, B
 
 Dim lTemp As Integer
 Dim sTemp As String
-Dim lTemp2 As Integer
+Dim lDataSize As Integer
 Dim lType As Integer
 Dim hRegKey As Integer
 
@@ -505,15 +505,15 @@ Dim hRegKey As Integer
   lTemp = RegOpenKeyEx(lRoot, sKey, 0, KEY_QUERY_VALUE, hRegKey)
   If lTemp = 0 Then
 
-    ' Passing 0 as the data pointer makes the API report the needed byte count in lTemp2 without
-    ' copying anything.
-    lTemp = RegQueryValueExNULL(hRegKey, sName, 0, lType, 0, lTemp2)
+    ' Passing 0 as the data pointer makes the API report the needed byte count in lDataSize
+    ' without copying anything.
+    lTemp = RegQueryValueExNULL(hRegKey, sName, 0, lType, 0, lDataSize)
     If lTemp = 0 Then
-      sTemp = New String(Chr(0), lTemp2)
-      lTemp = RegQueryValueExString(hRegKey, sName, 0, REG_SZ, sTemp, lTemp2)
+      sTemp = New String(Chr(0), lDataSize)
+      lTemp = RegQueryValueExString(hRegKey, sName, 0, REG_SZ, sTemp, lDataSize)
       If lTemp = 0 Then
         ' The reported size includes the terminating null, so one character is dropped.
-        GetRegistryValue = Left(sTemp, lTemp2 - 1)
+        GetRegistryValue = Left(sTemp, lDataSize - 1)
       Else
         GetRegistryValue = ""
       End If
