@@ -229,8 +229,8 @@ Fail:
 
 				If bSIDOK And bStreamFound Then
 					' A new filename is accepted only when no stream is open and the previous
-					' entry has been written, because bEntryWritten is True again only after a write.
-					' It also resets all per-entry state.
+					' entry has been written, because bEntryWritten is True again only after a
+					' write. It also resets all per-entry state.
 					If InStr(sLCaseLine, "$_filename") = 1 Then
 						If bStreamOpen Then
 							bSIDOK = False
