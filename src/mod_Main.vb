@@ -87,7 +87,7 @@ Module mod_Main
 	''' no message.
 	''' </summary>
 	Sub Main()
-		Dim sCmdLine As String
+		Dim sTmpDir As String
 
 		On Error GoTo Fail
 
@@ -95,10 +95,10 @@ Module mod_Main
 
 		' Lowercasing makes every switch test below case-insensitive, and the data-file path that
 		' RunSilent extracts is lowercased as well.
-		sCmdLine = LCase(Command())
+		sTmpDir = LCase(Command())
 
-		If InStr(sCmdLine, "-allowexpiredlicense") > 0 _
-		  Or InStr(sCmdLine, "/allowexpiredlicense") Then
+		If InStr(sTmpDir, "-allowexpiredlicense") > 0 _
+		  Or InStr(sTmpDir, "/allowexpiredlicense") Then
 			gbAllowBadSetinit = True
 		End If
 
@@ -111,8 +111,8 @@ Module mod_Main
 
 		If Len(gsUniqueTempDir) > 0 Then
 			' if we're allowed to run in silent mode ... go do it. 
-			If InStr(sCmdLine, "/s") > 0 Or InStr(sCmdLine, "-s") > 0 Then
-				Call RunSilent(sCmdLine)
+			If InStr(sTmpDir, "/s") > 0 Or InStr(sTmpDir, "-s") > 0 Then
+				Call RunSilent(sTmpDir)
 				' The temporary folder is removed here only after a silent run; the windowed
 				' branch does not call CleanUpTempDir here.
 				Call CleanUpTempDir()
